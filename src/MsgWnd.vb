@@ -26,8 +26,7 @@ Public Class MsgWnd
             If msg_cmd = DATA Then
                 MessageBox.Show("DATA")
                 Dim recv_data As String = Nothing
-                Dim temp As String = Marshal.PtrToStringUni(msg.LParam)
-                Dim b As Byte() = Encoding.Unicode.GetBytes(temp)
+                Dim b As Byte() = Encoding.Unicode.GetBytes(Marshal.PtrToStringUni(msg.LParam))
                 ' The shorter of the given length and the byte count keeps indexing inside the
                 ' array.
                 For i = 0 To CInt(Math.Min(msg_length, CLng(b.Length)) - 1)
