@@ -29,7 +29,7 @@ Public Class MsgWnd
                 Dim b As Byte() = Encoding.Unicode.GetBytes(Marshal.PtrToStringUni(msg.LParam))
                 ' The shorter of the given length and the byte count keeps indexing inside the
                 ' array.
-                For i = 0 To CInt(Math.Min(msg_length, CLng(b.Length)) - 1)
+                For i = 0 To CInt(Math.Min(msg_length, b.Length) - 1)
                     recv_data = recv_data & Chr(b(i))
                 Next
                 MessageBox.Show(recv_data)
